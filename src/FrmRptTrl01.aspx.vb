@@ -1,0 +1,82 @@
+Imports DB.VelbeZa.DAT
+
+Public Class FrmRptTrl01
+    Inherits System.Web.UI.Page
+    Private strRptFlag As String
+    Private intAcmYear As Integer
+    Private intAcmNoPrv As Integer
+    Private intAcmNo1 As Integer = 0
+    Private intAcmNo2 As Integer = 0
+    Private intAcpPayYear As Integer
+    Private intAcpPayNo As Integer
+    Private intAcpPayNo1 As Integer = 0
+    Private strAcmWordNum As String
+    Private strAcmKidNum As String
+    Private strBgtDepCode As String
+    Private strWorkDepCode As String
+    Private strDefUserNo As String
+    Private intAcmNo As Integer = 0
+    Private intPageDataQty As Integer
+
+    Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        strRptFlag = Request.QueryString("rptflag") & ""
+        intAcmYear = Request.QueryString("acmYear")
+        intAcmNoPrv = Request.QueryString("AcmNoPrv")
+        intAcmNo = Request.QueryString("AcmNo")
+        intAcmNo1 = Val(Request.QueryString("acmno1") & "")
+        intAcpPayYear = Request.QueryString("AcpPayYear")
+        intAcpPayNo = Request.QueryString("AcpPayNo")
+        intAcpPayNo1 = Request.QueryString("AcpPayNo1")
+        strAcmKidNum = Request.QueryString("acmkidNum") & ""
+        strAcmWordNum = Request.QueryString("acmWordNum") & ""
+        intPageDataQty = Val(Request.QueryString("PageDataQty") & "")
+
+        If intAcpPayYear = 0 Then
+            intAcpPayYear = intAcmYear
+        End If
+        Dim dtTrl01 As DataTable
+
+        dtTrl01 = DB.VelbeZa.DAT.ReportTrl.GeReportTrl01DT(intAcmYear, intAcmNo, intAcpPayYear, intAcpPayNo, intPageDataQty)
+        If dtTrl01.Rows.Count > 0 Then
+            For Each dr As DataRow In dtTrl01.Rows
+                If dr("零用金支付") & "" = "1" Then
+                    dr("零用金支付") = "零用金支付"
+                End If
+                If dr("零用金支付") & "" = "0" Then
+                    dr("零用金支付") = ""
+                End If
+            Next
+        End If
+
+        strRptFlag = "Trl01.xls"
+        '----------------------------------------------------
+        '增加轉帳 傳票明細
+        Dim myDataSet As New DataSet
+        Dim tblReportTrl01 As DataTable
+        tblReportTrl01 = dtTrl01.Copy()
+        tblReportTrl01.TableName = "Table2"
+        With dtTrl01
+            .DefaultView.RowFilter = "GroupNo > 1 " ' 轉帳
+            If .DefaultView.Count > 0 Then
+                For i As Integer = .DefaultView.Count - 1 To 0 Step -1
+                    .DefaultView(i).Delete()
+                Next
+            End If
+            myDataSet.AcceptChanges()
+        End With
+        With tblReportTrl01
+            .DefaultView.RowFilter = "GroupNo = 1 " ' 轉帳
+            If .DefaultView.Count > 0 Then
+                For i As Integer = .DefaultView.Count - 1 To 0 Step -1
+                    .DefaultView(i).Delete()
+                Next
+            End If
+            tblReportTrl01.AcceptChanges()
+        End With
+        myDataSet.Tables.Add(dtTrl01)
+
+        myDataSet.Tables.Add(tblReportTrl01)
+        ReportFun.ShowExcel(myDataSet, strRptFlag, "GroupNo", False)
+
+    End Sub
+End Class
