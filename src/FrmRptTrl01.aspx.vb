@@ -62,7 +62,7 @@ Public Class FrmRptTrl01
                     .DefaultView(i).Delete()
                 Next
             End If
-            myDataSet.AcceptChanges()
+            .AcceptChanges()
         End With
         With tblReportTrl01
             .DefaultView.RowFilter = "GroupNo = 1 " ' 轉帳

@@ -58,7 +58,7 @@ Public Class FrmRptTrl02
                     .DefaultView(i).Delete()
                 Next
             End If
-            myDataSet.AcceptChanges()
+            .AcceptChanges()
         End With
         With tblReportTrl02
             .DefaultView.RowFilter = "GroupNo=1 " ' 轉帳

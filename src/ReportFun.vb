@@ -115,6 +115,9 @@ Public Class ReportFun
             Else
                 Try
                     .DeleteWorkSheet("參數設定")
+                Catch ex As Exception
+                End Try
+                Try
                     .DeleteWorkSheet("範本")
                 Catch ex As Exception
                 End Try

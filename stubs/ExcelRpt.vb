@@ -21,7 +21,7 @@ Namespace Global.ExcelHelper
             objSheet = objBook.GetSheetAt(0)
         End Sub
 
-        '資料列填入第 intSheetNo 頁標題下; 已刪除未確認的列略過; DataGroupField 每個新值換頁
+        '資料列填入第 intSheetNo 頁標題下; DataGroupField 每個新值換頁
         Public Sub DataTableToExcel(ByVal dtData As DataTable, ByVal intSheetNo As Integer, ByVal arrColumns As Object)
             ChangeCurrentWorkSheet(intSheetNo)
             Dim dicColumns As New Dictionary(Of Integer, String)
@@ -39,7 +39,6 @@ Namespace Global.ExcelHelper
             Next
             Dim objGroup As Object = Nothing
             For Each dr As DataRow In dtData.Rows
-                If dr.RowState = DataRowState.Deleted Then Continue For
                 If DataGroupField <> "" Then
                     If objGroup IsNot Nothing AndAlso Not dr(DataGroupField).Equals(objGroup) Then objSheet.SetRowBreak(intRow)
                     objGroup = dr(DataGroupField)

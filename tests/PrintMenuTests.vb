@@ -81,6 +81,8 @@ Public Class PrintMenuTests
         Dim strHtml As String = Send("FrmRptTrl02.aspx?acmYear=115&acmNo=9001&acppayyear=0&acppayno=0&PageDataQty=0&rptflag=Trl02.xls")
         Assert.Equal({"1|115|7|甲商行|1200", "2|115|8|郵局|300", "3|115|7|甲商行|450"}, DataRows(strHtml))
         Assert.DoesNotContain("(續)", strHtml)
+        strHtml = Send("FrmRptTrl02.aspx?acmYear=115&acmNo=9001&acppayyear=0&acppayno=0&PageDataQty=2&rptflag=Trl02.xls")
+        Assert.Equal({"1|115|7|甲商行|1200", "2|115|8|郵局|300", "3|115|7|甲商行|450"}, DataRows(strHtml))
         strHtml = Send("FrmRptTrl02.aspx?acmYear=115&acmNo=9001&acppayyear=115&acppayno=7&PageDataQty=0&rptflag=Trl02.xls")
         Assert.Equal({"1|115|7|甲商行|1200", "3|115|7|甲商行|450"}, DataRows(strHtml))
     End Sub
