@@ -1,6 +1,6 @@
 Public Class ReportFun
 
-    Public Shared Sub ShowExcel(ByVal parDateSet As DataSet, ByVal parRptName As String, _
+    Public Shared Sub ShowExcel(ByVal parDataSet As DataSet, ByVal parRptName As String, _
                                 Optional ByVal parGroupField As String = Nothing, _
                                 Optional ByVal parDownLoadFlag As Boolean = True, _
                                 Optional ByVal parSortField As String = Nothing, _
@@ -71,16 +71,16 @@ Public Class ReportFun
         With objExcel
             .OpenExcel(strTemplateFile)
             .OutputFilePath = strOutputPath
-            .intMultipleSheets = parDateSet.Tables.Count
+            .intMultipleSheets = parDataSet.Tables.Count
             Dim dtData As DataTable
-            If parDateSet.Tables.Count > 1 Then
-                For i As Integer = 0 To parDateSet.Tables.Count - 1
+            If parDataSet.Tables.Count > 1 Then
+                For i As Integer = 0 To parDataSet.Tables.Count - 1
                     If i <> 0 Then
                         If parGroupField <> Nothing Then
                             .DataGroupField = parGroupField
                         End If
                     End If
-                    dtData = parDateSet.Tables(i)
+                    dtData = parDataSet.Tables(i)
                     If dtData.Rows.Count > 0 Then
                         .DataTableToExcel(dtData, i + 1, Nothing)
                         If i > 0 AndAlso parCopySheetFlag Then
@@ -95,7 +95,7 @@ Public Class ReportFun
                 Next
                 .ChangeCurrentWorkSheet(1)
             Else
-                dtData = parDateSet.Tables(0)
+                dtData = parDataSet.Tables(0)
                 .DataTableToExcel(dtData, 1, Nothing)
             End If
             .ClearLastPagePageBK()
