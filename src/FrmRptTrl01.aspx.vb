@@ -36,7 +36,7 @@ Public Class FrmRptTrl01
         End If
         Dim dtTrl01 As DataTable
 
-        dtTrl01 = DB.VelbeZa.DAT.ReportTrl.GeReportTrl01DT(intAcmYear, intAcmNo, intAcpPayYear, intAcpPayNo, intPageDataQty)
+        dtTrl01 = DB.VelbeZa.DAT.ReportTrl.GetReportTrl01DT(intAcmYear, intAcmNo, intAcpPayYear, intAcpPayNo, intPageDataQty)
         If dtTrl01.Rows.Count > 0 Then
             For Each dr As DataRow In dtTrl01.Rows
                 If dr("零用金支付") & "" = "1" Then

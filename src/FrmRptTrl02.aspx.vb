@@ -42,7 +42,7 @@ Public Class FrmRptTrl02
         End If
         Dim dtTrl02 As DataTable
 
-        dtTrl02 = DB.VelbeZa.DAT.ReportTrl.GeReportTrl02DT(intAcmYear, intAcmNo, intAcpPayYear, intAcpPayNo, intPageDataQty)
+        dtTrl02 = DB.VelbeZa.DAT.ReportTrl.GetReportTrl02DT(intAcmYear, intAcmNo, intAcpPayYear, intAcpPayNo, intPageDataQty)
 
         strRptFlag = "Trl02.xls"
         '----------------------------------------------------

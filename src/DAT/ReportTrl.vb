@@ -4,13 +4,13 @@ Namespace Global.DB.VelbeZa.DAT
 
     Public Class ReportTrl
 
-        Public Shared Function GeReportTrl01DT(ByVal intAcmYear As Integer, ByVal intAcmNo As Integer, ByVal intAcpPayYear As Integer, ByVal intAcpPayNo As Integer, ByVal intPageDataQty As Integer) As DataTable
+        Public Shared Function GetReportTrl01DT(ByVal intAcmYear As Integer, ByVal intAcmNo As Integer, ByVal intAcpPayYear As Integer, ByVal intAcpPayNo As Integer, ByVal intPageDataQty As Integer) As DataTable
             Return GetTrlDT("acdSubject AS ""科目"", acdSummary AS ""摘要"", acdAmount AS ""金額"", " &
                             "CASE WHEN acdPettyCash THEN '1' ELSE '0' END AS ""零用金支付""",
                             intAcmYear, intAcmNo, intAcpPayYear, intAcpPayNo, intPageDataQty)
         End Function
 
-        Public Shared Function GeReportTrl02DT(ByVal intAcmYear As Integer, ByVal intAcmNo As Integer, ByVal intAcpPayYear As Integer, ByVal intAcpPayNo As Integer, ByVal intPageDataQty As Integer) As DataTable
+        Public Shared Function GetReportTrl02DT(ByVal intAcmYear As Integer, ByVal intAcmNo As Integer, ByVal intAcpPayYear As Integer, ByVal intAcpPayNo As Integer, ByVal intPageDataQty As Integer) As DataTable
             Return GetTrlDT("acpPayYear AS ""付款年度"", acpPayNo AS ""付款號"", acpPayee AS ""受款人"", acdAmount AS ""金額""",
                             intAcmYear, intAcmNo, intAcpPayYear, intAcpPayNo, intPageDataQty)
         End Function
