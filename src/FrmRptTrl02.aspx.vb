@@ -15,7 +15,7 @@ Public Class FrmRptTrl02
     Private strBgtDepCode As String
     Private strWorkDepCode As String
     Private strDefUserNo As String
-    Private strDriectPrintFlag As String
+    Private strDirectPrintFlag As String
     Private strVisaStage As String
     Private strPrintAddVisaFlag As String = "0"
     Private intAcmNo As Integer = 0
