@@ -58,8 +58,8 @@ Public Class FrmPrintMenu
     End Sub
 
     Protected Sub BtnPrint_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BtnPrint.Click
-        Dim strQrySQL As String
-        strQrySQL = "acmYear=" & intDefYear & "&acmNo=" & intAcmNo & "&acmno1=" & intAcmNo1 & _
+        Dim strQueryString As String
+        strQueryString = "acmYear=" & intDefYear & "&acmNo=" & intAcmNo & "&acmno1=" & intAcmNo1 & _
               "&acppayyear=" & intAcpPayYear & "&acppayno=" & intAcpPayNo & "&acppayno1=" & intAcpPayNo1 & _
               "&page1qty=" & intPage1Qty & "&page2qty=" & intPage2Qty & _
               "&acmwordnum=" & strAcmWordNum & "&PageDataQty=" & intPageDataQty
@@ -71,11 +71,11 @@ Public Class FrmPrintMenu
                 strReportFlag = RBRptList.Items(i).Value
                 Select Case strReportFlag
                     Case "Trl01.xls"
-                        strQrySQL = strQrySQL & "&rptflag=" & RBRptList.Items(i).Value
-                        strFrameSrc = "../UI.VelbeZa.Web/FrmRptTrl01.aspx?" & strQrySQL
+                        strQueryString = strQueryString & "&rptflag=" & RBRptList.Items(i).Value
+                        strFrameSrc = "../UI.VelbeZa.Web/FrmRptTrl01.aspx?" & strQueryString
                     Case "Trl02.xls"
-                        strQrySQL = strQrySQL & "&rptflag=" & RBRptList.Items(i).Value
-                        strFrameSrc = "../UI.VelbeZa.Web/FrmRptTrl02.aspx?" & strQrySQL
+                        strQueryString = strQueryString & "&rptflag=" & RBRptList.Items(i).Value
+                        strFrameSrc = "../UI.VelbeZa.Web/FrmRptTrl02.aspx?" & strQueryString
                 End Select
             End If
         Next
